@@ -13,7 +13,7 @@ Public Class kawalcorona
             Using client = New WebClient()
                 ' Opening the stream is enough to count as connected. Any exception, whether DNS,
                 ' timeout or HTTP error, is reported as offline.
-                Using stream = client.OpenRead(Encoding.UTF8.GetString(Convert.FromBase64String("aHR0cDovL3d3dy5nb29nbGUuY29t")))
+                Using stream = client.OpenRead(Encoding.UTF8.GetString(Convert.FromBase64String(My.Settings.CheckUrl)))
                     Return True
                 End Using
             End Using
@@ -46,7 +46,7 @@ Public Class kawalcorona
 
                     ' This is a separate request from the connectivity check, and its failures are
                     ' not caught here, so they reach the caller.
-                    Dim json As String = wb.DownloadString(Encoding.UTF8.GetString(Convert.FromBase64String("aHR0cHM6Ly9hcGkua2F3YWxjb3JvbmEuY29tL3dpbGF5YWgv")))
+                    Dim json As String = wb.DownloadString(Encoding.UTF8.GetString(Convert.FromBase64String(My.Settings.DataUrl)))
                     Dim jsonObject As JArray
                     ' Parse throws unless the response's top level is a JSON array.
                     jsonObject = JArray.Parse(json)

@@ -43,6 +43,24 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("aHR0cDovL3d3dy5nb29nbGUuY29t")>  _
+        Public ReadOnly Property CheckUrl() As String
+            Get
+                Return CType(Me("CheckUrl"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("aHR0cHM6Ly9hcGkua2F3YWxjb3JvbmEuY29tL3dpbGF5YWgv")>  _
+        Public ReadOnly Property DataUrl() As String
+            Get
+                Return CType(Me("DataUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
