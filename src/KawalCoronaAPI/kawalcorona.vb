@@ -47,13 +47,13 @@ Public Class kawalcorona
                     ' This is a separate request from the connectivity check, and its failures are
                     ' not caught here, so they reach the caller.
                     Dim json As String = wb.DownloadString(Encoding.UTF8.GetString(Convert.FromBase64String(My.Settings.DataUrl)))
-                    Dim jsonObject As JArray
+                    Dim jsonArray As JArray
                     ' Parse throws unless the response's top level is a JSON array.
-                    jsonObject = JArray.Parse(json)
+                    jsonArray = JArray.Parse(json)
 
 
                     'listing json
-                    For Each rows As JToken In jsonObject
+                    For Each rows As JToken In jsonArray
                         ' A path absent from a row gives Nothing for that cell rather than an
                         ' exception.
                         Dim WILAYAH As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5Qcm92aW5zaV9JbmRvbmVzaWE=")))
