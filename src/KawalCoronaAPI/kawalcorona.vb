@@ -53,17 +53,17 @@ Public Class kawalcorona
 
 
                     'listing json
-                    For Each rows As JToken In jsonArray
+                    For Each row As JToken In jsonArray
                         ' A path absent from a row gives Nothing for that cell rather than an
                         ' exception.
-                        Dim WILAYAH As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5Qcm92aW5zaV9JbmRvbmVzaWE=")))
-                        Dim AKTIF As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfQWt0aWY=")))
-                        Dim DIRAWAT As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfRGlyYXdhdA==")))
-                        Dim SEMBUH As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfU2VtYnVo")))
-                        Dim MENINGGAL As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfTWVuaW5nZ2Fs")))
-                        Dim AKUMULASI_DIRAWAT As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX2RpcmF3YXQ=")))
-                        Dim AKUMULASI_SEMBUH As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX3NlbWJ1aA==")))
-                        Dim AKUMULASI_MENINGGAL As String = rows.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX21lbmluZ2dhbA==")))
+                        Dim WILAYAH As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5Qcm92aW5zaV9JbmRvbmVzaWE=")))
+                        Dim AKTIF As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfQWt0aWY=")))
+                        Dim DIRAWAT As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfRGlyYXdhdA==")))
+                        Dim SEMBUH As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfU2VtYnVo")))
+                        Dim MENINGGAL As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5LYXNfTWVuaW5nZ2Fs")))
+                        Dim AKUMULASI_DIRAWAT As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX2RpcmF3YXQ=")))
+                        Dim AKUMULASI_SEMBUH As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX3NlbWJ1aA==")))
+                        Dim AKUMULASI_MENINGGAL As String = row.SelectToken(Encoding.UTF8.GetString(Convert.FromBase64String("YXR0cmlidXRlcy5BY3VtbGF0aXZlX21lbmluZ2dhbA==")))
 
                         ' Rows.Add fills cells by position, so these arguments must stay in the
                         ' same order as the columns added above; reordering either list silently
